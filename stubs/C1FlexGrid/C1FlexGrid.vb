@@ -242,11 +242,6 @@ Namespace C1.Win.C1FlexGrid
             Invalidate()
         End Sub
 
-        Protected Overrides Sub OnFontChanged(ByVal e As EventArgs)
-            MyBase.OnFontChanged(e)
-            Relayout()
-        End Sub
-
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             Dim g As Graphics = e.Graphics
             g.Clear(SystemColors.Window)
