@@ -41,7 +41,7 @@ Namespace C1.Win.C1FlexGrid
 
     Public Class Row
         Friend Grid As C1FlexGrid
-        Friend Height As Integer = -1
+        Private Height As Integer = -1
 
         ' A row without its own height is Rows.DefaultSize tall.
         Public Property HeightDisplay As Integer
@@ -57,7 +57,7 @@ Namespace C1.Win.C1FlexGrid
 
     Public Class Column
         Friend Grid As C1FlexGrid
-        Friend ColWidth As Integer = -1
+        Private ColWidth As Integer = -1
         Private ColCaption As String = ""
 
         Public Property Caption As String
