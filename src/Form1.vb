@@ -1,4 +1,7 @@
 Public Class Form1
+    ' The picture last handed to the grid. The grid has drawn it by the time it asks for the
+    ' next cell's picture, which disposes it.
+    Private CellImage As System.Drawing.Image
 
 
     ''' <summary>
@@ -42,7 +45,9 @@ Public Class Form1
             If e.Col.Equals(2) AndAlso e.Row > 0 Then
                 ' TryCast gives Nothing for DBNull or non-byte values, which leaves the cell
                 ' without an image.
-                e.Image = GetImageFromByteArray(TryCast(C1FlexGrid1.Item(e.Row, e.Col), Byte()))
+                If CellImage IsNot Nothing Then CellImage.Dispose()
+                CellImage = GetImageFromByteArray(TryCast(C1FlexGrid1.Item(e.Row, e.Col), Byte()))
+                e.Image = CellImage
                 e.Style.ImageAlign = C1.Win.C1FlexGrid.ImageAlignEnum.Stretch
                 e.Style.Display = C1.Win.C1FlexGrid.DisplayEnum.ImageOnly
             End If

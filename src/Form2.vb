@@ -11,6 +11,9 @@ Public Class Form2
 
     Private SqlStr As String = ""
     Private OleDbdataSet As DataSet
+    ' The picture last handed to the grid. The grid has drawn it by the time it asks for the
+    ' next cell's picture, which disposes it.
+    Private CellImage As Image
 
     Private Sub Form2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
@@ -74,7 +77,9 @@ Public Class Form2
         Try
             ' Skips header row 0, since only column 2 holds image bytes.
             If e.Col.Equals(2) AndAlso e.Row > 0 Then
-                e.Image = GetImageFromByteArray(TryCast(C1FlexGrid1.Item(e.Row, e.Col), Byte()))
+                If CellImage IsNot Nothing Then CellImage.Dispose()
+                CellImage = GetImageFromByteArray(TryCast(C1FlexGrid1.Item(e.Row, e.Col), Byte()))
+                e.Image = CellImage
                 ' ImageAlign is left as the style has it, unlike Form1, which stretches the image
                 ' to the cell.
                 e.Style.Display = C1.Win.C1FlexGrid.DisplayEnum.ImageOnly

@@ -55,6 +55,19 @@ Public Class FormTests
         If Failure IsNot Nothing Then Throw New Exception("the form's check failed", Failure)
     End Sub
 
+    ' Draws the grid twice more and checks that each picture handed to it, but the last, is
+    ' disposed by then: repaints must not pile up pictures.
+    Private Shared Sub AssertRepaintsDisposePictures(ByVal grid As C1FlexGrid)
+        Dim Pictures As New List(Of Image)
+        AddHandler grid.OwnerDrawCell, Sub(sender, e) If e.Image IsNot Nothing Then Pictures.Add(e.Image)
+        For Each Repaint As Integer In {1, 2}
+            Using Drawn As New Bitmap(grid.Width, grid.Height)
+                grid.DrawToBitmap(Drawn, New Rectangle(0, 0, grid.Width, grid.Height))
+            End Using
+        Next
+        Assert.All(Pictures.Take(Pictures.Count - 1), Sub(Picture) Assert.Throws(Of ArgumentException)(Function() Picture.Width))
+    End Sub
+
     <Fact>
     Public Sub Form1_BindsStatusAndStretchesEachPictureOverItsCell()
         Dim OleObject As New List(Of Byte)({21, 28})
@@ -71,6 +84,7 @@ Public Class FormTests
                     Assert.Equal(Color.Red.ToArgb(), Drawn.GetPixel(Corner.X, Corner.Y).ToArgb())
                     Assert.Equal(Color.Blue.ToArgb(), Drawn.GetPixel(Corner.X, Corner.Y + 100).ToArgb())
                 Next
+                AssertRepaintsDisposePictures(Grid)
             End Sub)
     End Sub
 
@@ -88,6 +102,7 @@ Public Class FormTests
                 Assert.Equal(Color.Green.ToArgb(), Drawn.GetPixel(377, 85).ToArgb())
                 Assert.NotEqual(Color.Green.ToArgb(), Drawn.GetPixel(385, 78).ToArgb())
                 Assert.NotEqual(Color.Green.ToArgb(), Drawn.GetPixel(370, 60).ToArgb())
+                AssertRepaintsDisposePictures(Grid)
             End Sub)
     End Sub
 
