@@ -38,10 +38,9 @@ Public Class Form2
                        " FROM status" & _
                        " ORDER BY ID"
 
-            Dim Constr, g_ConStrRechte As String
+            Dim Constr As String
 
-            g_ConStrRechte = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=C:\temp\tImage.mdb;User Id=admin;Password=;"
-            Constr = g_ConStrRechte
+            Constr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=C:\temp\tImage.mdb;User Id=admin;Password=;"
 
             Dim dataAdapter As OleDb.OleDbDataAdapter
             dataAdapter = New OleDb.OleDbDataAdapter(SqlStr, Constr)
