@@ -65,8 +65,7 @@ Public Class Form1
             Else
                 Dim offset As Integer = 0
 
-                ' Arrays that start with 21, 28 have their first 78 bytes skipped, so 1078 bytes
-                ' give a 1000-byte stream.
+                ' Arrays that start with 21, 28 have their first 78 bytes skipped.
                 If (picData(0) = 21 AndAlso picData(1) = 28) Then
                     offset = 78
                 End If

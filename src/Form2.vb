@@ -107,8 +107,7 @@ Public Class Form2
                 ' Bytes that cannot be decoded are ignored and Nothing is returned, which leaves
                 ' the cell blank.
                 Try
-                    ' With the marker, 500 bytes give a 422-byte stream starting at index 78. The
-                    ' stream stays open because the image keeps reading it.
+                    ' The stream stays open because the image keeps reading it.
                     ms = New MemoryStream(picData, offset, picData.Length - offset)
                     bmp = Image.FromStream(ms)
 
