@@ -43,9 +43,9 @@ Public Class Form1
         Try
             ' Row 0 is the header and holds a caption, not image bytes.
             If e.Col.Equals(2) AndAlso e.Row > 0 Then
+                If CellImage IsNot Nothing Then CellImage.Dispose()
                 ' TryCast gives Nothing for DBNull or non-byte values, which leaves the cell
                 ' without an image.
-                If CellImage IsNot Nothing Then CellImage.Dispose()
                 CellImage = GetImageFromByteArray(TryCast(C1FlexGrid1.Item(e.Row, e.Col), Byte()))
                 e.Image = CellImage
                 e.Style.ImageAlign = C1.Win.C1FlexGrid.ImageAlignEnum.Stretch
